@@ -9,7 +9,7 @@ Namespace Passwordstate
 
         Private Shared ReadOnly Generator As RandomNumberGenerator = RandomNumberGenerator.Create()
         Private Shared ReadOnly WordList As New Lazy(Of String())(
-            Function() File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App_Data", "words.txt")).Where(Function(w) w.Trim() <> "").Select(Function(w) w.Trim()).ToArray())
+            Function() File.ReadAllLines(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "App_Data", "words.txt")).Select(Function(w) w.Trim()).Where(Function(w) w <> "").ToArray())
 
         ''' <summary>
         ''' One password: Pattern alone when GeneratePattern is on, else the alphanumeric part and
