@@ -179,19 +179,19 @@ Module Program
             reader.GetValues(row)
             rows.Add(row)
         End While
-        ' kind: "bit", 4 or 8 (int or bigint), else nvarchar
-        Dim kinds(count - 1) As Object
+        ' the value's size: 1 bit, 4 int, 8 bigint, 0 nvarchar
+        Dim sizes(count - 1) As Integer
         w.Write(CByte(&H81)) : w.Write(CUShort(count))
         For i = 0 To count - 1
             Dim column = i
             Dim present = rows.Select(Function(r) r(column)).Where(Function(v) Not IsDBNull(v)).ToList()
             If declared(i).Contains("BIT") Then
-                kinds(i) = "bit" : w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&H68, 1})
+                sizes(i) = 1 : w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&H68, 1})
             ElseIf present.Count > 0 AndAlso present.All(Function(v) TypeOf v Is Long) Then
-                kinds(i) = If(present.All(Function(v) CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue), 4, 8)
-                w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&H26, CByte(kinds(i))})
+                sizes(i) = If(present.All(Function(v) CLng(v) >= Integer.MinValue AndAlso CLng(v) <= Integer.MaxValue), 4, 8)
+                w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&H26, CByte(sizes(i))})
             Else
-                kinds(i) = "nvarchar" : w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})
+                sizes(i) = 0 : w.Write(0) : w.Write(CUShort(1)) : w.Write(New Byte() {&HE7, &H40, &H1F, 9, 4, &HD0, 0, &H34})
             End If
             WriteBVarChar(w, reader.GetName(i))
         Next
@@ -199,15 +199,15 @@ Module Program
             w.Write(CByte(&HD1))
             For i = 0 To count - 1
                 Dim value = row(i)
-                If kinds(i) Is "nvarchar" Then
+                If sizes(i) = 0 Then
                     If IsDBNull(value) Then w.Write(CUShort(&HFFFF)) : Continue For
                     Dim bytes = Encoding.Unicode.GetBytes(Convert.ToString(value))
                     w.Write(CUShort(bytes.Length)) : w.Write(bytes)
                 ElseIf IsDBNull(value) Then
                     w.Write(CByte(0))
-                ElseIf kinds(i) Is "bit" Then
+                ElseIf sizes(i) = 1 Then
                     w.Write(CByte(1)) : w.Write(CByte(If(CLng(value) <> 0, 1, 0)))
-                ElseIf kinds(i) = 4 Then
+                ElseIf sizes(i) = 4 Then
                     w.Write(CByte(4)) : w.Write(CInt(value))
                 Else
                     w.Write(CByte(8)) : w.Write(CLng(value))
