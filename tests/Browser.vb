@@ -41,7 +41,8 @@ Public Class Browser
         Dim result As New Dictionary(Of String, String)
         For Each input As Match In Regex.Matches(Html, "<input ((?:[^>""]|""[^""]*"")*)>")
             Dim tag = input.Groups(1).Value
-            Dim box = Attribute(tag, "type") = "checkbox" OrElse Attribute(tag, "type") = "radio"
+            Dim type = Attribute(tag, "type")
+            Dim box = type = "checkbox" OrElse type = "radio"
             If tag.Contains("disabled=") OrElse (box AndAlso Not tag.Contains("checked=")) Then Continue For
             result(Attribute(tag, "name")) = If(Attribute(tag, "value"), If(box, "on", ""))
         Next
@@ -53,11 +54,15 @@ Public Class Browser
 
     ''' <summary>The lines of RandomPasswords that are not blank.</summary>
     Public Function Passwords() As String()
-        Return Fields()("RandomPasswords").Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToArray()
+        Return Fields()("RandomPasswords").Split({vbCrLf, vbLf}, StringSplitOptions.None).Select(Function(l) l.Trim()).Where(Function(l) l <> "").ToArray()
+    End Function
+
+    Public Function Tag(id As String) As String
+        Return Regex.Match(Html, "<[^>]*\bid=""" & id & """[^>]*>").Value
     End Function
 
     Public Function Disabled(id As String) As Boolean
-        Return Regex.Match(Html, "<[^>]*\bid=""" & id & """[^>]*>").Value.Contains("disabled=")
+        Return Tag(id).Contains("disabled=")
     End Function
 
     Private Shared Function Attribute(tag As String, name As String) As String

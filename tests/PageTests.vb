@@ -110,7 +110,7 @@ Public Class PageTests
     <Fact>
     Public Sub PassiveNodeDisablesSave()
         Dim page = WithRow("UPDATE [SystemSettings] SET [PassiveNode] = 1", "UPDATE [SystemSettings] SET [PassiveNode] = 0", AddressOf Admin)
-        Dim save = Regex.Match(page.Html, "<[^>]*id=""SaveButton""[^>]*>").Value
+        Dim save = page.Tag("SaveButton")
         Assert.Contains("stLink2_Disabled", save)
         Assert.DoesNotContain("onclick", save)
     End Sub
