@@ -273,8 +273,8 @@ Public Class admin_passwordgenerator_add
     End Sub
 
     ''' <summary>
-    ''' Fills RandomPasswords with NoPasswords distinct candidates, screening them against the
-    ''' banned list unless the session disables that. With SpellAsWell, each password is followed by
+    ''' Fills RandomPasswords with NoPasswords distinct candidates (fewer after 100 duplicates),
+    ''' screening them against the banned list unless the session disables that. With SpellAsWell, each password is followed by
     ''' its spelled-out form.
     ''' </summary>
     Sub GenerateRandomPasswords(ByVal SpellAsWell As Boolean)
@@ -349,9 +349,10 @@ Public Class admin_passwordgenerator_add
                         RandomPasswords.Text &= strPassword2 & vbNewLine
                     Else
                         ' Lowering the counter makes Next repeat the same slot. A duplicate is
-                        ' therefore retried, and the loop ends only after that many distinct
-                        ' passwords have been kept or rejected.
-                        i = i - 1
+                        ' therefore retried, until 100 duplicates in all; after that its slot
+                        ' is left empty, so settings with too few passwords still end the loop.
+                        PasswordDuplicatedCount = PasswordDuplicatedCount + 1
+                        If PasswordDuplicatedCount < 100 Then i = i - 1
                     End If
                 End If
 
@@ -363,13 +364,15 @@ Public Class admin_passwordgenerator_add
                     End If
                     RandomPasswords.Text &= strPassword2 & vbNewLine
                 Else
-                    i = i - 1
+                    PasswordDuplicatedCount = PasswordDuplicatedCount + 1
+                    If PasswordDuplicatedCount < 100 Then i = i - 1
                 End If
 
             End If
 
         Next
 
+        If PasswordDuplicatedCount >= 100 Then strPasswordDuplicated = "Fewer passwords than requested are listed, as these settings gave too many duplicates" & vbNewLine
         If strPasswordDuplicated <> "" Then RandomPasswords.Text &= vbNewLine & strPasswordDuplicated
         ' Rejected passwords are listed after the accepted ones, separated by a blank line, one
         ' "password ---- reason" per line.
@@ -398,9 +401,9 @@ Public Class admin_passwordgenerator_add
         ' branch is a case-insensitive substring test with String.Contains, not a regular
         ' expression.
         If Session("UseRegExMatchingBadPasswords") = False Then
-            ' Only the candidate is lowercased here, so exact matching finds only entries stored
-            ' in lowercase. On a hit, the lowercased password is returned.
-            If badPasswordsArray.IndexOf(strPassword) <> -1 Then
+            ' Entries are compared ignoring case, as in the other branch. On a hit, the lowercased
+            ' password is returned.
+            If badPasswordsArray.Cast(Of String)().Contains(strPassword, StringComparer.OrdinalIgnoreCase) Then
                 strReturnValue = strPassword
             End If
         Else

@@ -4,6 +4,8 @@
 ''' </summary>
 Public Class PageTests
 
+    Private Const TooManyDuplicates As String = "Fewer passwords than requested are listed, as these settings gave too many duplicates"
+
     Private Shared Function Admin() As Browser
         Return New Browser().Open("add.aspx")
     End Function
@@ -42,6 +44,17 @@ Public Class PageTests
             Assert.Matches("^[a-z]{1,7}-.{5,7}$", password)
         Next
         Assert.Equal({"qwerty ---- Bad Password match against 'qwerty' as set by your Security Administrators"}, Pattern("qwerty", "2").Passwords().Distinct())
+    End Sub
+
+    <Fact>
+    Public Sub SettingsWithTooFewPasswordsStopRetryingDuplicates()
+        Assert.Equal({"fixed", TooManyDuplicates}, Pattern("fixed", "2").Passwords())
+    End Sub
+
+    <Fact>
+    Public Sub ExactMatchingIgnoresTheCaseOfTheBannedEntry()
+        Dim page = WithRow("INSERT INTO [BadPasswords] VALUES ('Fixed')", "DELETE FROM [BadPasswords] WHERE [BadPassword] = 'Fixed'", Function() Pattern("fixed", "1"))
+        Assert.StartsWith("fixed ---- Bad Password match against 'fixed' ", page.Passwords().Single())
     End Sub
 
     <Fact>
@@ -103,8 +116,8 @@ Public Class PageTests
 
     <Fact>
     Public Sub IndicatorFiveTurnsTheScreeningOff()
-        Dim page = WithRow("UPDATE [SystemSettings] SET [BadPasswordStrengthIndicator] = 5", "UPDATE [SystemSettings] SET [BadPasswordStrengthIndicator] = 1", Function() Pattern("qwerty", "1"))
-        Assert.Equal({"qwerty"}, page.Passwords())
+        Dim page = WithRow("UPDATE [SystemSettings] SET [BadPasswordStrengthIndicator] = 5", "UPDATE [SystemSettings] SET [BadPasswordStrengthIndicator] = 1", Function() Pattern("qwerty", "2"))
+        Assert.Equal({"qwerty", TooManyDuplicates}, page.Passwords())
     End Sub
 
     <Fact>
