@@ -210,15 +210,13 @@ Public Class admin_passwordgenerator_add
     ''' one-element array for the lookup.
     ''' </summary>
     Sub QueryPasswordStrengthPolicy(ByVal PasswordStrengthPolicyID As Integer)
-        Dim errorMessage As String = ""
-
         Dim dt As New DataTable
         Dim ids(0) As String
         ids(0) = PasswordStrengthPolicyID
         dt = PasswordStrengthPolicy.QueryPasswordStrengthPolicy(ids)
 
         If dt.Rows.Count = 0 Then
-            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & Reflection.MethodBase.GetCurrentMethod().Name.ToString()
+            HttpContext.Current.Session("FunctionCall") = "Page = " & Page.Request.Url.AbsolutePath & ", Method = " & Reflection.MethodBase.GetCurrentMethod().Name
             ' With False the request is not ended, so PopulateFields and the rest of Page_Load
             ' still run before the redirect reaches the browser.
             Response.Redirect("/error/recordnotfound.aspx", False)
@@ -286,7 +284,6 @@ Public Class admin_passwordgenerator_add
         Dim strPasswordDuplicated As String
 
         Dim strPassword2 As String
-        Dim strPassword3 As String
 
 
         RandomPasswords.Text = ""
@@ -299,7 +296,6 @@ Public Class admin_passwordgenerator_add
         End If
 
         strPassword2 = ""
-        strPassword3 = ""
         strPasswordDuplicated = ""
         ' VB array bounds are upper indices, so NoPasswords "15" gives 16 slots (0 to 15). The
         ' loop fills 1 to 15 and slot 0 stays Nothing. CInt throws if the box is blank or not
