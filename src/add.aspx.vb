@@ -272,8 +272,8 @@ Public Class admin_passwordgenerator_add
 
     ''' <summary>
     ''' Fills RandomPasswords with NoPasswords distinct candidates (fewer after 100 duplicates),
-    ''' screening them against the banned list unless the session disables that. With SpellAsWell, each password is followed by
-    ''' its spelled-out form.
+    ''' screening them against the banned list unless the session disables that. With
+    ''' SpellAsWell, each password is followed by its spelled-out form.
     ''' </summary>
     Sub GenerateRandomPasswords(ByVal SpellAsWell As Boolean)
 
