@@ -283,7 +283,7 @@ Public Class admin_passwordgenerator_add
         Dim strBadPasswordMessage As String = ""
         Dim strPasswordDuplicated As String
 
-        Dim strPassword2 As String
+        Dim strPassword As String
 
 
         RandomPasswords.Text = ""
@@ -295,14 +295,14 @@ Public Class admin_passwordgenerator_add
             ReturnBadPasswordsArray()
         End If
 
-        strPassword2 = ""
+        strPassword = ""
         strPasswordDuplicated = ""
         ' VB array bounds are upper indices, so NoPasswords "15" gives 16 slots (0 to 15). The
         ' loop fills 1 to 15 and slot 0 stays Nothing. CInt throws if the box is blank or not
         ' numeric.
         Dim Passwords(CInt(NoPasswords.Text)) As String
         For i = 1 To CInt(NoPasswords.Text)
-            strPassword2 = RandomPassword.Generate(IncludeAlphaSpecial.Checked, _
+            strPassword = RandomPassword.Generate(IncludeAlphaSpecial.Checked, _
                                                        IncludeWordPhrases.Checked, _
                                                        MinLength.Text, _
                                                        MaxLength.Text, _
@@ -327,22 +327,22 @@ Public Class admin_passwordgenerator_add
             ' The Else branch below repeats the duplicate handling without the banned-password
             ' check.
             If Session("BadPasswordStrengthIndicator") <> "5" Then
-                strBadPasswordString = CheckForBadPasswords(strPassword2)
+                strBadPasswordString = CheckForBadPasswords(strPassword)
 
                 ' A banned password is reported but never retried. Its slot stays Nothing, so the
                 ' list can hold fewer passwords than requested.
                 If strBadPasswordString <> "" Then
                     badPasswordMessage = "Bad Password match against '" & strBadPasswordString & "' as set by your Security Administrators"
-                    strBadPasswordMessage = strBadPasswordMessage & strPassword2 & " ---- " & badPasswordMessage & vbNewLine
+                    strBadPasswordMessage = strBadPasswordMessage & strPassword & " ---- " & badPasswordMessage & vbNewLine
                 Else
                     ' The raw password is stored before any spelling is appended. Duplicate
                     ' detection therefore compares passwords, not display lines.
-                    If Array.IndexOf(Passwords, strPassword2) = -1 Then
-                        Passwords(i) = strPassword2
+                    If Array.IndexOf(Passwords, strPassword) = -1 Then
+                        Passwords(i) = strPassword
                         If SpellAsWell Then
-                            strPassword2 = strPassword2 & "   " & Password.SpeltOutPassword(strPassword2)
+                            strPassword = strPassword & "   " & Password.SpeltOutPassword(strPassword)
                         End If
-                        RandomPasswords.Text &= strPassword2 & vbNewLine
+                        RandomPasswords.Text &= strPassword & vbNewLine
                     Else
                         ' Lowering the counter makes Next repeat the same slot. A duplicate is
                         ' therefore retried, until 100 duplicates in all; after that its slot
@@ -353,12 +353,12 @@ Public Class admin_passwordgenerator_add
                 End If
 
             Else
-                If Array.IndexOf(Passwords, strPassword2) = -1 Then
-                    Passwords(i) = strPassword2
+                If Array.IndexOf(Passwords, strPassword) = -1 Then
+                    Passwords(i) = strPassword
                     If SpellAsWell Then
-                        strPassword2 = strPassword2 & "   " & Password.SpeltOutPassword(strPassword2)
+                        strPassword = strPassword & "   " & Password.SpeltOutPassword(strPassword)
                     End If
-                    RandomPasswords.Text &= strPassword2 & vbNewLine
+                    RandomPasswords.Text &= strPassword & vbNewLine
                 Else
                     PasswordDuplicatedCount = PasswordDuplicatedCount + 1
                     If PasswordDuplicatedCount < 100 Then i = i - 1
