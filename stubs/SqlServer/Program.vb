@@ -59,8 +59,7 @@ Module Program
                             pos += 2 + 2 * data(pos)
                             values(If(name = "", "#" & values.Count, name)) = ReadValue(data, pos)
                         Loop
-                        Dim statement = values("#0")
-                        Execute(conn, statement, values.Where(Function(p) p.Key.StartsWith("@")).ToDictionary(Function(p) p.Key, Function(p) p.Value), w)
+                        Execute(conn, values("#0"), values.Where(Function(p) p.Key.StartsWith("@")).ToDictionary(Function(p) p.Key, Function(p) p.Value), w)
                     Case Else
                         WriteDone(w, 0, 0)
                 End Select
